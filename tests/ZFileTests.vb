@@ -1,5 +1,3 @@
-Imports Analog1
-
 ''' <summary>
 ''' One class, so the tests that share ReadData run one after another.
 ''' </summary>
