@@ -12,15 +12,15 @@ Module Module1_ZFile
         Dim ReadMsg(1000) As String
         Dim SumCount, ii As Integer
         Try
-            Dim AAA As New System.IO.StreamReader(FileName)
-            SumCount = 0
-            Do
-                ReadMsg(SumCount) = AAA.ReadLine
-                SumCount += 1
-            Loop Until (ReadMsg(SumCount - 1) Is Nothing)
+            Using AAA As New System.IO.StreamReader(FileName)
+                SumCount = 0
+                Do
+                    ReadMsg(SumCount) = AAA.ReadLine
+                    SumCount += 1
+                Loop Until (ReadMsg(SumCount - 1) Is Nothing)
 
-            ii = SumCount - 1
-            AAA.Close()
+                ii = SumCount - 1
+            End Using
             If ReadMsg(0) <> DatFirstName Then
                 ' On a header mismatch ReadData is left untouched and ReadToLoad is not called.
                 MsgboxCH(LangStr(1219), 16) '"打开文件错误！"
@@ -57,13 +57,13 @@ Module Module1_ZFile
         Dim jjj, iii As Integer
         Dim strfilename As String = Application.StartupPath & "\DataLoad.dat"
         Try
-            Dim iStreamReader As New System.IO.StreamReader(strfilename)
-            jjj = 0
-            Do
-                StrRead(jjj) = iStreamReader.ReadLine
-                jjj += 1
-            Loop Until StrRead(jjj - 1) Is Nothing
-            iStreamReader.Close()
+            Using iStreamReader As New System.IO.StreamReader(strfilename)
+                jjj = 0
+                Do
+                    StrRead(jjj) = iStreamReader.ReadLine
+                    jjj += 1
+                Loop Until StrRead(jjj - 1) Is Nothing
+            End Using
             iii = jjj - 1
         Catch
             iii = jjj - 1
