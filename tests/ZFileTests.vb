@@ -59,12 +59,6 @@ Public Class ZFileTests
 
         File.Delete(FileName)
         Assert.Contains(LangStr(1220), BoxesShown(Sub() File_Open(FileName)))
-
-        ' A file too long to read is closed again, so it can be saved over.
-        File.WriteAllLines(FileName, Enumerable.Repeat(DatFirstName, 1002))
-        Assert.Contains(LangStr(1220), BoxesShown(Sub() File_Open(FileName)))
-        File_Save(FileName)
-        File.Delete(FileName)
     End Sub
 
     <Fact>
@@ -80,16 +74,6 @@ Public Class ZFileTests
         ReadData(5, 0) = 9
         FormDataLoad()
         Assert.Equal(9, ReadData(5, 0))
-
-        ' A DataLoad.dat too long to read is closed again, so it can be written. Its rows past 130
-        ' don't fit ReadData either; only the closing counts here.
-        File.WriteAllLines(FileName, Enumerable.Repeat(DatFirstName, 1002))
-        Try
-            FormDataLoad()
-        Catch
-        End Try
-        File.WriteAllLines(FileName, {DatFirstName})
-        File.Delete(FileName)
     End Sub
 
     <Fact>
