@@ -10,28 +10,28 @@ Module Module1_ZFile
     Public StrRead(1000) As String
     Public Sub File_Open(FileName As String)
         Dim ReadMsg(1000) As String
-        Dim SumCount, ii As Integer
+        Dim SumCount, LineCount As Integer
         Try
-            Using AAA As New System.IO.StreamReader(FileName)
+            Using iStreamReader As New System.IO.StreamReader(FileName)
                 SumCount = 0
                 Do
-                    ReadMsg(SumCount) = AAA.ReadLine
+                    ReadMsg(SumCount) = iStreamReader.ReadLine
                     SumCount += 1
                 Loop Until (ReadMsg(SumCount - 1) Is Nothing)
 
-                ii = SumCount - 1
+                LineCount = SumCount - 1
             End Using
             If ReadMsg(0) <> DatFirstName Then
                 ' On a header mismatch ReadData is left untouched and ReadToLoad is not called.
                 MsgboxCH(LangStr(1219), 16) '"打开文件错误！"
             Else
-                For AA = 1 To ii - 1
+                For N = 1 To LineCount - 1
                     For i = 0 To 11
                         ' Spaces are removed and value i is taken from characters 2i+1 and 2i+2.
                         ' For example, "0A 1F" becomes "0A1F", and i = 1 reads "1F" = 31.
-                        ReadData(4 + AA, i) = Val("&H" & Mid(Replace(ReadMsg(AA), " ", ""), 2 * i + 1, 2))
+                        ReadData(4 + N, i) = Val("&H" & Mid(Replace(ReadMsg(N), " ", ""), 2 * i + 1, 2))
                     Next i
-                Next AA
+                Next N
                 ' Called only after every row is copied, so it sees the whole table.
                 ReadToLoad()
             End If
@@ -42,33 +42,33 @@ Module Module1_ZFile
     Public Sub File_Save(FileName As String)
         ' StrWrite must be refreshed from ReadData before writing, or stale lines would be saved.
         SaveDatachang(5, 130)
-        Dim AAA1 As New System.IO.StreamWriter(FileName)
-        AAA1.WriteLine(DatFirstName)
-        AAA1.Flush()
+        Dim iStreamWriter As New System.IO.StreamWriter(FileName)
+        iStreamWriter.WriteLine(DatFirstName)
+        iStreamWriter.Flush()
         ' Rows 5 to 130 give 126 data lines after the header, matching the 4 + N mapping in
         ' File_Open.
         For N = 5 To 130
-            AAA1.WriteLine(StrWrite(N))
-            AAA1.Flush()
+            iStreamWriter.WriteLine(StrWrite(N))
+            iStreamWriter.Flush()
         Next
-        AAA1.Close()
+        iStreamWriter.Close()
     End Sub
     Public Sub FormDataLoad()
-        Dim jjj, iii As Integer
+        Dim SumCount, LineCount As Integer
         Dim strfilename As String = Application.StartupPath & "\DataLoad.dat"
         Try
             Using iStreamReader As New System.IO.StreamReader(strfilename)
-                jjj = 0
+                SumCount = 0
                 Do
-                    StrRead(jjj) = iStreamReader.ReadLine
-                    jjj += 1
-                Loop Until StrRead(jjj - 1) Is Nothing
+                    StrRead(SumCount) = iStreamReader.ReadLine
+                    SumCount += 1
+                Loop Until StrRead(SumCount - 1) Is Nothing
             End Using
-            iii = jjj - 1
+            LineCount = SumCount - 1
         Catch
-            iii = jjj - 1
+            LineCount = SumCount - 1
         End Try
-        For N = 1 To iii - 1
+        For N = 1 To LineCount - 1
             For i = 0 To 11
                 ReadData(4 + N, i) = Val("&H" & Mid(Replace(StrRead(N), " ", ""), 2 * i + 1, 2))
             Next i
