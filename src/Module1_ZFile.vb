@@ -23,7 +23,7 @@ Module Module1_ZFile
             End Using
             If ReadMsg(0) <> DatFirstName Then
                 ' On a header mismatch ReadData is left untouched and ReadToLoad is not called.
-                MsgboxCH(LangStr(1219), 16) '"打开文件错误！"
+                MsgboxCH(LangStr(1219), MsgBoxStyle.Critical) '"打开文件错误！"
             Else
                 For N = 1 To LineCount - 1
                     For i = 0 To 11
@@ -36,7 +36,7 @@ Module Module1_ZFile
                 ReadToLoad()
             End If
         Catch ex As Exception
-            MsgboxCH(LangStr(1220), 16)
+            MsgboxCH(LangStr(1220), MsgBoxStyle.Critical)
         End Try
     End Sub
     Public Sub File_Save(FileName As String)
